@@ -1,0 +1,6 @@
+''' <summary>
+''' Declares no members here, unlike the text cleaners that expose a shared Clean.
+''' </summary>
+Public Class DocumentXmlCleaner
+
+End Class

@@ -1,0 +1,388 @@
+Imports System.IO
+Imports System.Data.SqlClient
+Imports System.Data.Odbc
+Imports System.Data.OleDb
+
+Imports ConversionStorage
+Imports ConversionStorage.DataController
+Imports ConversionStorage.EnumCollection
+Imports ConversionStorage.Domain
+Imports ConversionStorage.Repositories
+
+Imports DocuPro.LegalUtil
+
+Partial Public Class frmMain
+    Inherits System.Windows.Forms.Form
+
+    Private a As DateTime
+
+    ''' <summary>
+    ''' Any error while loading departments is swallowed, so leaving the field never raises to the
+    ''' user.
+    ''' </summary>
+    Private Sub txtDestDatabase_Leave(sender As Object, e As System.EventArgs)
+        Try
+            LoadDepartments()
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+    Private Sub btnImageBrowse_Click(sender As System.Object, e As System.EventArgs)
+        If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
+            txtSrcImages.Text = dlgFolder.SelectedPath
+        End If
+    End Sub
+
+    Private Sub RadioButton1_CheckedChanged(sender As System.Object, e As System.EventArgs)
+
+    End Sub
+
+    ''' <summary>
+    ''' Reads every current-revision page from the source, finds the matching document in the
+    ''' destination by archive number and department, then copies or moves its TIF into
+    ''' &lt;resource_path&gt;\Images\&lt;department&gt;\&lt;yyyy&gt;\&lt;MMM&gt;\&lt;dd&gt; and
+    ''' registers it. Sets mWarning when no department is chosen.
+    ''' </summary>
+    Public Sub ConvertImagesRalvonix(ByVal conSrc As OleDbConnection, ByVal conDest As OleDbConnection)
+        Dim cmdSelect As New OleDbCommand
+        Dim cmdTarget As New OleDbCommand
+        Dim daSource As New OleDbDataAdapter
+        Dim dtSourceBatch As New DataTable
+        Dim dtSearch As DataTable
+        Dim drSearch As OleDbDataReader = Nothing
+        Dim row As DataRow
+        Dim foundRows() As DataRow
+
+        Dim name As String
+        Dim strName As String
+        Dim deptID As Integer
+        Dim docID As Integer
+        Dim sql As String
+        Dim intDefault As Integer
+        Dim path As String
+        Dim dataPath As String
+        Dim baseDirectory As String
+        Dim archiveNumber As String
+        Dim departmentName As String
+        Dim revNumber As String
+        Dim strPath As String
+        Dim imageFile As String
+        Dim year As Integer
+        Dim imgSearch As String
+        Dim pageNumber As Integer
+        Dim retDirectory As DirectoryInfo
+        Dim created As DateTime
+        Dim imgDirectory As String
+        Dim revLocation As String
+        Dim count As Integer
+        Dim fileName As String
+        Dim docType As String
+        Dim originalCreated As DateTime
+        Dim dest As String
+        Dim relPath As String
+        Dim imgFile As FileInfo
+        Dim logOnly As Boolean
+        Dim files() As FileInfo
+
+        cmdSelect.Connection = conSrc
+        cmdTarget.Connection = conDest
+
+        mWarning = False
+
+        sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
+        cmdTarget.CommandText = sql
+        ' When no resource_path row exists, ExecuteScalar returns Nothing and path becomes just
+        ' "\Images\".
+        path = cmdTarget.ExecuteScalar() & "\Images\"
+        ' Appending "" turns Nothing into an empty string, so the check below covers an unset
+        ' combo box as well.
+        departmentName = cboDepartments.Text & ""
+
+        If String.IsNullOrEmpty(departmentName) Then
+            MessageBox.Show("Please select a department from the list.")
+            mWarning = True
+        Else
+            deptID = GetDepartmentID(conDest, departmentName)
+
+            ' The join on ActRevision keeps only images of each document's active revision. Rows
+            ' come sorted by archive number, then source file and page.
+            sql = "SELECT FD_BEE5029A, DocGUID, ActRevision, StorageRevLocationSubID,StorageRev, SourceFileName, PageNo, dbo.FD_Images.CreatedOn FROM dbo.FD_Documents INNER JOIN dbo.FD_Images ON dbo.FD_Documents.GUID = dbo.FD_Images.DocGUID AND dbo.FD_Documents.ActRevision = dbo.FD_Images.RevNo ORDER BY FD_BEE5029A, SourceFileName, PageNo"
+
+            cmdSelect.CommandText = sql
+
+            drSearch = cmdSelect.ExecuteReader
+            While drSearch.Read
+
+                ' A trailing backslash is ensured so the folder parts below join into one path.
+                baseDirectory = txtSrcImages.Text
+                If Not baseDirectory.EndsWith("\") Then
+                    baseDirectory += "\"
+                End If
+                revLocation = String.Empty
+                revNumber = String.Empty
+                strPath = String.Empty
+                fileName = String.Empty
+                imageFile = String.Empty
+                pageNumber = 0
+                ' PageNo 7 gives pageNumber 7 and imageFile "0007". A null PageNo leaves 0 and an
+                ' empty string.
+                If Not IsDBNull(drSearch.Item("PageNo")) Then
+                    imageFile = drSearch.Item("PageNo").ToString
+                    pageNumber = Val(imageFile & "")
+                    imageFile = imageFile.PadLeft(4, "0")
+                End If
+
+                archiveNumber = String.Empty
+                If Not IsDBNull(drSearch.Item("FD_BEE5029A")) Then
+                    archiveNumber = Trim(drSearch.Item("FD_BEE5029A"))
+                End If
+                If Not IsDBNull(drSearch.Item("SourceFileName")) Then
+                    fileName = Trim(drSearch.Item("SourceFileName"))
+                End If
+                revLocation = drSearch.Item("StorageRevLocationSubID").ToString
+                ' StorageRevLocationSubID 42 becomes "00000042". The folder names on disk are
+                ' zero-padded to eight digits.
+                revLocation = revLocation.PadLeft(8, "0")
+
+                revNumber = Trim(drSearch.Item("DocGUID")) & ".FDD"
+
+                strPath = drSearch.Item("StorageRev").ToString()
+
+                ' StorageRev 3 becomes "00000003.REV".
+                strPath = strPath.PadLeft(8, "0") & ".REV"
+
+                ' Without an archive number docID is 0, so the row also reaches the "no document
+                ' found" log entry below and is logged twice.
+                If Not String.IsNullOrEmpty(archiveNumber) Then
+                    docID = GetDocID(conDest, archiveNumber, deptID)
+                Else
+                    docID = 0
+                    relPath = departmentName & "\Exceptions"
+                    WriteLogEntry("No Document number accompanying SourceFileName " & drSearch.Item("SourceFileName") & " PageNo " & drSearch.Item("PageNo"))
+                End If
+
+                ' Path: <base>\<rev location>\<document guid>.FDD\<revision>.REV\Files\
+                imgDirectory = baseDirectory & revLocation & "\" & revNumber & "\" & strPath & "\Files\"
+                If docID > 0 Then
+                    created = GetRecordDate(conDest, docID)
+                    ' In the format string "\\" yields a literal backslash, so a record dated 5
+                    ' March 2011 in department "Legal" gives "Legal\2011\Mar\05". The month
+                    ' abbreviation follows the current culture.
+                    relPath = departmentName & "\" & Format(created, "yyyy\\MMM\\dd")
+                    dest = path & relPath
+                    retDirectory = New DirectoryInfo(imgDirectory)
+                    UpdateStatus("Converting images for doc " & archiveNumber, False)
+                    If retDirectory.Exists Then
+                        ' Only TIFs directly in the Files folder are considered, and subfolders
+                        ' are ignored.
+                        files = retDirectory.GetFiles("*.TIF", SearchOption.TopDirectoryOnly)
+                        For Each imgFile In files
+                            ' The department/date folder is created only once a TIF exists in the
+                            ' source folder, so documents without images leave no empty folders.
+                            If Not Directory.Exists(dest) Then
+                                Directory.CreateDirectory(dest)
+                            End If
+                            ' Archive "A123" with page 7 gives "A123-0007.tif". A null PageNo
+                            ' gives "A123-.tif", so such pages share one name.
+                            strName = archiveNumber & "-" & imageFile & ".tif"
+                            ' Only the file named exactly as SourceFileName is handled. Exit For
+                            ' below stops after the first match, so one source row yields at most
+                            ' one image.
+                            If imgFile.Name = fileName Then
+                                If File.Exists(imgFile.FullName) Then
+                                    ' Copy overwrites any existing target. Copy-skip leaves an
+                                    ' existing target untouched. Otherwise the file is moved, and
+                                    ' if the target exists the move throws, is logged, and the
+                                    ' source stays in place.
+                                    If radCopy.Checked = True Then
+                                        If File.Exists(dest & "\" & strName) Then
+                                            Try
+                                                File.Copy(imgFile.FullName, dest & "\" & strName, True)
+                                            Catch ex As Exception
+                                                WriteLogEntry("Overwriting file " & strName)
+                                            End Try
+
+                                        Else
+                                            File.Copy(imgFile.FullName, dest & "\" & strName, True)
+                                        End If
+                                    ElseIf radCopySkip.Checked = True Then
+                                        Try
+                                            File.Copy(imgFile.FullName, dest & "\" & strName)
+                                        Catch ex As Exception
+                                            WriteLogEntry(strName & " image file already exists")
+                                        End Try
+                                    Else
+                                        Try
+                                            File.Move(imgFile.FullName, dest & "\" & strName)
+                                        Catch ex As Exception
+                                            WriteLogEntry(strName & " image file already exists")
+                                        End Try
+
+                                    End If
+
+                                Else
+                                    WriteLogEntry(archiveNumber & "> File not found: " & imgFile.FullName)
+                                End If
+
+                                ' The page is registered even when the copy or move above failed
+                                ' or was skipped, so the database record does not prove the file
+                                ' reached dest.
+                                Try
+                                    Dim NewImage As New ConversionStorage.Domain.Image
+
+                                    NewImage.DocID = docID
+                                    NewImage.RelativePath = relPath
+                                    NewImage.FileName = strName
+                                    NewImage.PageNumber = pageNumber
+                                    ConversionStorage.DataController.Images.StoreImage(NewImage)
+                                Catch ex As Exception
+                                    WriteLogEntry(strName & " exception occurred working with image: " & ex.Message)
+                                End Try
+                                Exit For
+                            End If
+                        Next
+                    End If
+                Else
+                    WriteLogEntry(archiveNumber & " no document found for image file " & drSearch.Item("SourceFileName") & " PageNo " & drSearch.Item("PageNo"))
+                End If
+
+            End While
+
+            If chkSearch.Checked = True Then
+                imgSearch = 1
+            Else
+                imgSearch = 0
+            End If
+            cmdSelect.Dispose()
+            cmdTarget.Dispose()
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Walks the files of the chosen image folder directly, with no per-file lookup in the source
+    ''' connection.
+    ''' </summary>
+    Public Sub ConvertImages(ByVal conSrc As OdbcConnection, ByVal conDest As OleDbConnection)
+        Dim cmdSelect As New OdbcCommand
+        Dim cmdTarget As New OleDbCommand
+        Dim daSource As New OdbcDataAdapter
+        Dim dtSourceBatch As New DataTable
+        Dim dtSearch As DataTable
+        Dim drSearch As OleDbDataReader
+        Dim name As String
+        Dim strName As String
+        Dim deptID As Integer
+        Dim docID As Integer
+        Dim sql As String
+        Dim intDefault As Integer
+        Dim path As String
+        Dim dataPath As String
+        Dim baseDirectory As String
+        Dim archiveNumber As String
+        Dim departmentName As String
+        Dim revNumber As String
+        Dim strPath As String
+        Dim imageFile As String
+        Dim year As Integer
+        Dim imgSearch As String
+        Dim pageNumber As Integer
+        Dim retDirectory As DirectoryInfo
+        Dim created As DateTime
+        Dim imgDirectory As String
+        Dim revLocation As String
+        Dim count As Integer
+        Dim fileName As String
+        Dim docType As String
+        Dim originalCreated As DateTime
+        Dim dest As String
+        Dim relPath As String
+        Dim imgFile As FileInfo
+        Dim logOnly As Boolean
+        Dim files() As FileInfo
+
+        cmdSelect.Connection = conSrc
+        cmdTarget.Connection = conDest
+
+        mWarning = False
+
+        Dim imgDir As String
+        Dim searchPattern As String
+        Dim appDirectory As DirectoryInfo
+        imgDir = txtSrcImages.Text
+        If Not imgDir.EndsWith("\") Then imgDir += "\"
+
+        'Get department
+
+        sql = "SELECT OptionValue FROM Options WHERE OptionKey = 'resource_path'"
+        cmdTarget.CommandText = sql
+        path = cmdTarget.ExecuteScalar() & "\Images\"
+        departmentName = cboDepartments.Text & ""
+
+        If String.IsNullOrEmpty(departmentName) Then
+            MessageBox.Show("Please select a department from the list.")
+            mWarning = True
+        Else
+            deptID = GetDepartmentID(conDest, departmentName)
+            appDirectory = New DirectoryInfo(imgDir)
+            If chkSearch.Checked = True Then
+                imgSearch = 1
+            Else
+                imgSearch = 0
+            End If
+            ' The string "1" or "0" converts to SearchOption: 1 is AllDirectories and includes
+            ' subfolders, 0 is TopDirectoryOnly. "*.*" takes every file regardless of extension.
+            files = appDirectory.GetFiles("*.*", imgSearch)
+
+            For Each imgFile In files
+                If File.Exists(imgFile.FullName) Then
+                    If radCopy.Checked = True Then
+                        If File.Exists(dest & "\" & imageFile) Then
+                            Try
+                                File.Copy(imgFile.FullName, dest & "\" & imageFile, True)
+                            Catch ex As Exception
+                                WriteLogEntry("Overwriting file " & imageFile)
+                            End Try
+
+                        Else
+                            File.Copy(imgFile.FullName, dest & "\" & imageFile, True)
+                        End If
+                    ElseIf radCopySkip.Checked = True Then
+                        Try
+                            File.Copy(imgFile.FullName, dest & "\" & imageFile)
+                        Catch ex As Exception
+                            WriteLogEntry(imageFile & " image file already exists")
+                        End Try
+                    Else
+                        Try
+                            File.Move(imgFile.FullName, dest & "\" & imageFile)
+                        Catch ex As Exception
+                            WriteLogEntry(imageFile & " image file already exists")
+                        End Try
+
+                    End If
+
+                Else
+                    WriteLogEntry(archiveNumber & "> File not found: " & imgFile.FullName)
+                End If
+
+                Try
+                    Dim NewImage As New ConversionStorage.Domain.Image
+
+                    NewImage.DocID = docID
+                    NewImage.RelativePath = relPath
+                    NewImage.FileName = fileName
+                    NewImage.PageNumber = pageNumber
+                    ConversionStorage.DataController.Images.StoreImage(NewImage)
+                Catch ex As Exception
+                    WriteLogEntry(fileName & " exception occurred working with image: " & ex.Message)
+                End Try
+            Next
+            cmdSelect.Dispose()
+            cmdTarget.Dispose()
+        End If
+    End Sub
+
+
+End Class
