@@ -13,6 +13,7 @@ Public Class LegalTextCleaner
             Select Case dfd.FieldName
                 Case "DocNumber"
                     docnumber = dfd.SingleValue
+                    cleaned.DocNumber = docnumber
 
                 Case "City"
                     Dim newCityname As String = dfd.SingleValue

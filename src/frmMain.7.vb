@@ -20,7 +20,7 @@ Partial Public Class frmMain
     ''' Any error while loading departments is swallowed, so leaving the field never raises to the
     ''' user.
     ''' </summary>
-    Private Sub txtDestDatabase_Leave(sender As Object, e As System.EventArgs)
+    Private Sub txtDestDatabase_Leave(sender As Object, e As System.EventArgs) Handles txtDestDatabase.Leave
         Try
             LoadDepartments()
 
@@ -29,10 +29,134 @@ Partial Public Class frmMain
         End Try
     End Sub
 
-    Private Sub btnImageBrowse_Click(sender As System.Object, e As System.EventArgs)
+    Private Sub btnImageBrowse_Click(sender As System.Object, e As System.EventArgs) Handles btnImageBrowse.Click
         If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
             txtSrcImages.Text = dlgFolder.SelectedPath
         End If
+    End Sub
+
+    Private Sub btnSrcBrowse_Click(sender As System.Object, e As System.EventArgs) Handles btnSrcBrowse.Click
+        If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
+            txtSrcData.Text = dlgFolder.SelectedPath
+        End If
+    End Sub
+
+    Private Sub btnLog_Click(sender As System.Object, e As System.EventArgs) Handles btnLog.Click
+        If dlgFolder.ShowDialog = Windows.Forms.DialogResult.OK Then
+            txtLog.Text = dlgFolder.SelectedPath
+        End If
+    End Sub
+
+    Private Sub frmMain_Load(sender As Object, e As System.EventArgs) Handles Me.Load
+        txtSrcServer.Text = My.Settings.SourceServer
+        txtSrcData.Text = My.Settings.SourceData
+        txtSrcImages.Text = My.Settings.SourceImages
+        txtLog.Text = My.Settings.LogFolder
+        txtDestSql.Text = My.Settings.DestServer
+        txtDestDatabase.Text = My.Settings.DestDatabase
+        lblVersion.Text = "Version " & My.Application.Info.Version.ToString
+    End Sub
+
+    Private Sub linkSaveSettings_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles linkSaveSettings.LinkClicked
+        My.Settings.SourceServer = txtSrcServer.Text
+        My.Settings.SourceData = txtSrcData.Text
+        My.Settings.SourceImages = txtSrcImages.Text
+        My.Settings.LogFolder = txtLog.Text
+        My.Settings.DestServer = txtDestSql.Text
+        My.Settings.DestDatabase = txtDestDatabase.Text
+        My.Settings.Save()
+    End Sub
+
+    ''' <summary>
+    ''' SQL_CONSTR with its [server] and [database] tokens filled in.
+    ''' </summary>
+    Private Function ConnectionString(ByVal server As String, ByVal database As String) As String
+        Return SQL_CONSTR.Replace("[server]", server).Replace("[database]", database)
+    End Function
+
+    ''' <summary>
+    ''' Fills the department list with every department of the destination database.
+    ''' </summary>
+    Private Sub LoadDepartments()
+        Dim conDest As New OleDbConnection(ConnectionString(txtDestSql.Text, txtDestDatabase.Text))
+        Dim cmd As New OleDbCommand
+        conDest.Open()
+        cmd.Connection = conDest
+        cmd.CommandText = "SELECT DeptName FROM Departments"
+        Dim rdr As OleDbDataReader = cmd.ExecuteReader
+        cboDepartments.Items.Clear()
+        While rdr.Read
+            cboDepartments.Items.Add(rdr("DeptName") & String.Empty)
+        End While
+        rdr.Close()
+        cmd.Dispose()
+        conDest.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Writes one line, the time and the entry, to the log of the running conversion. Outside a
+    ''' run no log is open and nothing is written.
+    ''' </summary>
+    Public Sub WriteLogEntry(ByVal entry As String)
+        If mLogWriter IsNot Nothing Then mLogWriter.WriteLine(Now.ToString & " " & entry)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the message in lblStatus and paints it at once, as the conversion loops are long. When
+    ''' flag is True the message is also written to the log.
+    ''' </summary>
+    Public Sub UpdateStatus(ByVal message As String, ByVal flag As Boolean)
+        lblStatus.Text = message
+        lblStatus.Refresh()
+        If flag Then WriteLogEntry(message)
+    End Sub
+
+    ''' <summary>
+    ''' Runs each ticked area against the source and destination databases, in the order that their
+    ''' lookups need, writing Conversion.log in the log folder. The run stops after an area that
+    ''' finds no department chosen (mWarning) and ends on the first exception.
+    ''' </summary>
+    Private Sub btnConvert_Click(sender As System.Object, e As System.EventArgs) Handles btnConvert.Click
+        Dim conSrc As OleDbConnection = Nothing
+        Dim conDest As OleDbConnection = Nothing
+
+        mStartTime = Now
+        mWarning = False
+        Try
+            mLogFile = New FileStream(Path.Combine(txtLog.Text, "Conversion.log"), FileMode.Append)
+            mLogWriter = New StreamWriter(mLogFile)
+            conSrc = New OleDbConnection(ConnectionString(txtSrcServer.Text, txtSrcData.Text))
+            conSrc.Open()
+            conDest = New OleDbConnection(ConnectionString(txtDestSql.Text, txtDestDatabase.Text))
+            conDest.Open()
+            DataController.Connection = conDest
+
+            If chkSubdiv.Checked Then ConvertSubdivisions(conSrc, conDest)
+            If chkCust.Checked Then ConvertCustomers(conSrc, conDest)
+            If chkDocs.Checked Then ConvertDocs(conSrc, conDest)
+            If Not mWarning AndAlso chkEvents.Checked Then ConvertEventLogs(conSrc, conDest)
+            If Not mWarning AndAlso chkLegal.Checked Then ConvertLegals(conSrc, conDest)
+            If Not mWarning AndAlso chkGovtLots.Checked Then ConvertGovtLots(conSrc, conDest)
+            If Not mWarning AndAlso chkNames.Checked Then ConvertParties(conSrc, conDest)
+            If Not mWarning AndAlso chkPartyAddress.Checked Then
+                Dim conText As New OdbcConnection(TEXT_CONSTR & txtSrcData.Text)
+                conText.Open()
+                ConvertPartyAddresses(conText, conDest)
+                conText.Close()
+            End If
+            If Not mWarning AndAlso chkRelated.Checked Then ConvertRelatedDocs(conSrc, conDest)
+            If Not mWarning AndAlso chkParcel.Checked Then ConvertAssessorNumbers(conSrc, conDest)
+            If Not mWarning AndAlso txtSrcImages.Text <> String.Empty Then ConvertImagesRalvonix(conSrc, conDest)
+
+            UpdateStatus("Conversion finished in " & Now.Subtract(mStartTime).ToString("hh\:mm\:ss"), True)
+        Catch ex As Exception
+            UpdateStatus(ex.Message, True)
+        Finally
+            If mLogWriter IsNot Nothing Then mLogWriter.Close()
+            mLogWriter = Nothing
+            If conSrc IsNot Nothing Then conSrc.Close()
+            If conDest IsNot Nothing Then conDest.Close()
+        End Try
     End Sub
 
     Private Sub RadioButton1_CheckedChanged(sender As System.Object, e As System.EventArgs)

@@ -1,0 +1,2 @@
+Public Class CleanedUpPartyAddress
+End Class

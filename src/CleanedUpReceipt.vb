@@ -1,0 +1,2 @@
+Public Class CleanedUpReceipt
+End Class

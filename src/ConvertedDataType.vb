@@ -1,0 +1,5 @@
+Public Enum ConvertedDataType
+    [String]
+    [Date]
+    Numeric
+End Enum
