@@ -51,6 +51,7 @@ Public Class MainWindowTests
         For Each choice In choices
             Dim chosen As String = Directory.CreateDirectory(Path.Combine(folder, choice.Value.Name)).FullName
             form.dlgFolder.SelectedPath = chosen
+            ' Once the folder dialog shows, the user presses its OK on the folder already selected.
             Dim accept As New Timer With {.Interval = 200}
             AddHandler accept.Tick, Sub()
                                         accept.Stop()
