@@ -448,6 +448,7 @@ Partial Public Class frmMain
                     inst.Party2 = String.Empty
                     Dim i As Instrument = inst
                     DataController.Instruments.StoreInstrument(i)
+                    intInstID = GetInstIDByCode(conDest, strInstCode)
                     WriteLogEntry(strDocNumber & "> Instrument not found. Added new instrument using code " & strInstCode & " for the name and code fields.")
                 End If
 
