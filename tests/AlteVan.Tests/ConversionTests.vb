@@ -1,5 +1,3 @@
-Imports System.Data.Odbc
-
 ''' <summary>
 ''' Each area ticked in the main window and converted with the Convert button, from a source
 ''' database made here into a destination made from stubs/DocumentPro.sql; each checks the rows
@@ -186,24 +184,21 @@ Public Class ConversionTests
     <Fact>
     Public Sub PartyAddressesFromTheTextFileAttachToTheGrantee()
         Dim folder As String = NewFolder()
+        MakeSource(folder, "")
         MakeDestination(folder, "INSERT INTO Documents (DocNumber, DepartmentID) VALUES ('2008000036', 1);" &
                                 "INSERT INTO Parties (DocID, PartyName, PartyType, SortOrder) VALUES (1, 'DOE, JANE', 2, 1);")
-        Dim textFile As String = Path.Combine(folder, "rcgrna.db")
-        Execute(textFile, "CREATE TABLE txt (DocNumber varchar(14), GFlag int, GRec int, Addr1 varchar(40), Addr2 varchar(40), City varchar(30), State varchar(2), Zip varchar(10));" &
-                          "INSERT INTO txt VALUES ('0002008000036', 0, 1, ' 1 MAIN ST ', NULL, 'AMES', 'IA', '500101234'), ('0002008000036', 0, 4, '9 OAK', NULL, 'AMES', 'IA', '50010');")
+        Dim textFolder As String = Directory.CreateDirectory(Path.Combine(folder, "Legacy")).FullName
+        File.WriteAllText(Path.Combine(textFolder, "rcgrna.txt"),
+            "DocNumber,GFlag,GRec,Addr1,Addr2,City,State,Zip" & vbCrLf &
+            """0002008000036"",0,1,"" 1 MAIN ST, REAR "",,AMES,IA,500101234" & vbCrLf &
+            "0002008000036,0,4,9 OAK,,AMES,IA,50010" & vbCrLf)
         Dim form As frmMain = PrepareForm(folder)
+        form.txtSrcData.Text = textFolder
+        form.chkPartyAddress.Checked = True
 
-        Using text As New OdbcConnection("Driver={SQLite3};Database=:memory:")
-            text.Open()
-            Using attach As New OdbcCommand("ATTACH DATABASE '" & textFile & "' AS rcgrna", text)
-                attach.ExecuteNonQuery()
-            End Using
-            Dim con As Object = OpenDestination(folder)
-            form.ConvertPartyAddresses(text, con)
-            con.Close()
-        End Using
+        Convert(form)
 
-        Assert.Equal({"1|1 MAIN ST||AMES|IA|50010-1234"}, Rows(folder, "SELECT PartyID, Address1, Address2, City, State, Zip FROM PartyAddresses"))
+        Assert.Equal({"1|1 MAIN ST, REAR||AMES|IA|50010-1234"}, Rows(folder, "SELECT PartyID, Address1, Address2, City, State, Zip FROM PartyAddresses"))
     End Sub
 
     <Fact>
