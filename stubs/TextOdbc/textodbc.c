@@ -200,7 +200,8 @@ SQLRETURN SQL_API SQLGetData(SQLHSTMT stmt, SQLUSMALLINT column, SQLSMALLINT typ
 {
     Handle *h = stmt;
     const char *data;
-    size_t width, left, fit, i;
+    SQLWCHAR *out = value;
+    size_t left, fit, i;
     if (!h->fetched) return fail(h, "24000", "Invalid cursor state", "");
     if (column < 1 || column > h->columns) return fail(h, "07009", "Invalid descriptor index", "");
     if (type != SQL_C_WCHAR) return fail(h, "07006", "Only text can be read", "");
@@ -215,17 +216,11 @@ SQLRETURN SQL_API SQLGetData(SQLHSTMT stmt, SQLUSMALLINT column, SQLSMALLINT typ
     }
     left = strlen(data) - h->getOffset;
     if (left == 0) return SQL_NO_DATA;
-    width = type == SQL_C_WCHAR ? sizeof(SQLWCHAR) : 1;
-    fit = size >= (SQLLEN)width ? size / width - 1 : 0;
+    fit = size >= (SQLLEN)sizeof(SQLWCHAR) ? size / sizeof(SQLWCHAR) - 1 : 0;
     if (fit > left) fit = left;
-    for (i = 0; i < fit; i++) {
-        unsigned char c = data[h->getOffset + i];
-        if (width == 1) ((SQLCHAR *)value)[i] = c; else ((SQLWCHAR *)value)[i] = c;
-    }
-    if (size >= (SQLLEN)width) {
-        if (width == 1) ((SQLCHAR *)value)[fit] = 0; else ((SQLWCHAR *)value)[fit] = 0;
-    }
-    *indicator = left * width;
+    for (i = 0; i < fit; i++) out[i] = (unsigned char)data[h->getOffset + i];
+    if (size >= (SQLLEN)sizeof(SQLWCHAR)) out[fit] = 0;
+    *indicator = left * sizeof(SQLWCHAR);
     h->getOffset += fit;
     if (fit < left) {
         snprintf(h->state, sizeof h->state, "01004");
