@@ -6,6 +6,7 @@ Public Class DocumentTextCleaner
     Public Shared Function Clean(ByVal dirtyFields As List(Of DirtyFieldData)) As CleanedUpDocument
         Dim doc As New CleanedUpDocument
         Dim recordDateTime As Date?
+        Dim docDateRejected As Boolean
         Dim docNumber As String
 
         For Each dfd In dirtyFields
@@ -27,7 +28,8 @@ Public Class DocumentTextCleaner
 
                 Case "DocumentDate"
                     ' A Nothing or empty DocumentDate leaves DocDate untouched. Only text that is
-                    ' present but rejected is logged and replaced with recordDateTime.
+                    ' present but rejected is logged and replaced with the record date, also when
+                    ' RecordDate comes later.
                     If Not dfd.SingleValue Is Nothing Then
                         Dim newDocumentDate As String = dfd.SingleValue.ToString
                         If Not String.IsNullOrEmpty(newDocumentDate) Then
@@ -38,14 +40,15 @@ Public Class DocumentTextCleaner
                             Else
                                 frmMain.WriteLogEntry(docNumber + "> Invalid document date " + newDocumentDate)
                                 doc.DocDate = recordDateTime
+                                docDateRejected = True
                             End If
                         End If
                     End If
 
                 Case "RecordDate"
-                    Dim newRecordDate As String = dfd.SingleValue.ToString
-                    ' Unlike DocumentDate, a rejected RecordDate always falls back to a fixed
-                    ' date, so RecordDateTime is set whenever this field is present.
+                    Dim newRecordDate As String = dfd.SingleValue & String.Empty
+                    ' Unlike DocumentDate, a rejected or Nothing RecordDate always falls back to a
+                    ' fixed date, so RecordDateTime is set whenever this field is present.
                     If IsDate(newRecordDate) AndAlso Year(CDate(newRecordDate)) > 1755 Then
                         doc.RecordDateTime = CDate(dfd.SingleValue)
                     Else
@@ -54,6 +57,8 @@ Public Class DocumentTextCleaner
                         ' day-first or month-first cultures.
                         doc.RecordDateTime = DateValue("1/1/1900")
                     End If
+                    recordDateTime = doc.RecordDateTime
+                    If docDateRejected Then doc.DocDate = recordDateTime
 
                 Case "ReturnTo"
                     Dim newReturnTo As String = dfd.SingleValue

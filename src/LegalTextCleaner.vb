@@ -81,10 +81,10 @@ Public Class LegalTextCleaner
                 Case "Sec"
                     Dim newSec As String = dfd.SingleValue
 
-                    ' Only the exact text "00" is cleared. Other values are left-padded to two
-                    ' digits ("5" becomes "05"), and longer ones are cut to two ("123" becomes
-                    ' "12").
-                    If newSec <> "00" Then
+                    ' An empty value and the exact text "00" are cleared. Other values are
+                    ' left-padded to two digits ("5" becomes "05"), and longer ones are cut to two
+                    ' ("123" becomes "12").
+                    If newSec <> "00" AndAlso newSec <> String.Empty Then
                         newSec = newSec.PadLeft(2, "0"c)
                     Else
                         newSec = String.Empty
@@ -153,6 +153,7 @@ Public Class LegalTextCleaner
                         Else
                             notes += newLegalDesc
                         End If
+                        cleaned.Notes = notes
                         cleaned.Legal = String.Empty
 
                     ElseIf newLegalDesc <> "ALL" Then
@@ -212,7 +213,8 @@ Public Class LegalTextCleaner
             End Select
         Next
 
-        cleaned.Legal = qtrs
+        ' Quarter fields, when any came, give the legal description in place of the Legal field.
+        If Not String.IsNullOrEmpty(qtrs) Then cleaned.Legal = qtrs
         Return cleaned
     End Function
 End Class

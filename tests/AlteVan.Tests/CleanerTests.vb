@@ -19,9 +19,10 @@ Public Class CleanerTests
         Assert.Equal(#2/3/1800#, accepted.ReturnDate.Value)
 
         Dim rejected As CleanedUpDocument = DocumentTextCleaner.Clean(Fields("DocumentDate", "1755-12-31", "RecordDate", "not a date", "ReturnDate", "1700-01-01"))
-        Assert.Null(rejected.DocDate)
+        Assert.Equal(#1/1/1900#, rejected.DocDate.Value)
         Assert.Equal(#1/1/1900#, rejected.RecordDateTime.Value)
-        Assert.Null(rejected.ReturnDate)
+        Assert.Equal(#1/1/1900#, rejected.ReturnDate.Value)
+        Assert.Equal(#1/1/1900#, DocumentTextCleaner.Clean(Fields("RecordDate", Nothing)).RecordDateTime.Value)
     End Sub
 
     <Fact>
@@ -51,7 +52,7 @@ Public Class CleanerTests
         Assert.Equal("7|12|05", trs("007", "012", "5"))
         Assert.Equal("||", trs("000", "0", "00"))
         Assert.Equal("12N|5W|12", trs("12N", "5W", "123"))
-        Assert.Equal("12345AB|12345AB|00", trs("12345ABC", "12345ABC", ""))
+        Assert.Equal("12345AB|12345AB|", trs("12345ABC", "12345ABC", ""))
     End Sub
 
     <Fact>
@@ -59,6 +60,8 @@ Public Class CleanerTests
         Dim legal As CleanedUpLegal = LegalTextCleaner.Clean(Fields(
             "QtrQtrQtr", "N", "QtrQtr", "NE", "Qtr", "SW", "Legal", "PART", "Block", "A 12B", "Lot", "12345678901"))
         Assert.Equal("N2NE4SW4", legal.Legal)
+        Assert.Equal("PART", legal.Notes)
+        Assert.Equal("NE4SW4", LegalTextCleaner.Clean(Fields("Legal", "NE SW")).Legal)
         Assert.Equal("A12", legal.Block)
         Assert.Equal("1234567890", legal.Lot)
     End Sub
