@@ -207,15 +207,15 @@ Partial Public Class frmMain
                         & "'" & SqlSafe(state) & "', " _
                         & "'" & SqlSafe(zip) & "')"
                     cmdDest.CommandText = SQL
-                    ' A failed insert is ignored without a log entry, and the loop moves on to the
-                    ' next row.
+                    ' A failed insert is logged, and the loop moves on to the next row.
                     Try
                         cmdDest.ExecuteNonQuery()
                     Catch ex As Exception
+                        WriteLogEntry("Document " & docno & " address " & addr1 & " not written: " & ex.Message)
                     End Try
-                ElseIf partyid = 0 Then
-                    WriteLogEntry("Document " & docno & " had no grantee in Document Pro.")
                 End If
+            Else
+                WriteLogEntry("Document " & docno & " had no grantee in Document Pro.")
             End If
         Loop
         dtrSource.Close()
@@ -412,7 +412,7 @@ Partial Public Class frmMain
             dirImagesSource = New DirectoryInfo(SourceBase)
 
             For Each flSource As FileInfo In dirImagesSource.GetFiles("*.000", SearchOption.AllDirectories)
-                Dim dirCurrent As String = dirImagesSource.FullName
+                Dim dirCurrent As String = flSource.DirectoryName
                 'Company       = Field1   char(12)
                 'City_state    = Field2   char(30)
                 'Doc_num       = DocNumber  char(14)
@@ -461,6 +461,7 @@ Partial Public Class frmMain
                 schemaIni = schemaIni & "Col16=Field16 Text" & vbNewLine
                 schemaIni = schemaIni & "Col17=Created Text" & vbNewLine
                 schemaIni = schemaIni & "Col18=FileName Text" & vbNewLine & vbNewLine
+                File.WriteAllText(SourceBase & "schema.ini", schemaIni)
                 ' The copy always lands in the source base folder, whichever subfolder the .000
                 ' file came from. An existing .txt of the same name is left as it is.
                 If Not File.Exists(SourceBase & "\" & sourceTableName) Then flSource.CopyTo(SourceBase & "\" & sourceTableName)
@@ -469,6 +470,7 @@ Partial Public Class frmMain
                 SQL = "SELECT * FROM " & sourceTableName & ""
                 cmdSource.CommandText = SQL
                 adaSource.SelectCommand = cmdSource
+                dtSource.Clear()
                 adaSource.Fill(dtSource)
 
                 Dim prevDocNo As String
@@ -498,13 +500,20 @@ Partial Public Class frmMain
                     'determine document's destination subfolder based on recording date (created)
                     Dim recdate As Date
                     Dim created As String = dr("Created") & String.Empty
-                    If Not String.IsNullOrEmpty(created) Then
-                        ' Created is read as yyyymmdd, so "20080115" becomes "2008-01-15" for
-                        ' DateValue.
-                        created = Microsoft.VisualBasic.Left(created, 4) & "-" & created.Substring(4, 2) & "-" & Microsoft.VisualBasic.Right(created, 2) 'convert yyyymmdd to yyyy-mm-dd
-                    End If
+                    ' A row whose Created is empty or not a date is logged and skipped.
+                    Try
+                        If Not String.IsNullOrEmpty(created) Then
+                            ' Created is read as yyyymmdd, so "20080115" becomes "2008-01-15" for
+                            ' DateValue.
+                            created = Microsoft.VisualBasic.Left(created, 4) & "-" & created.Substring(4, 2) & "-" & Microsoft.VisualBasic.Right(created, 2) 'convert yyyymmdd to yyyy-mm-dd
+                        End If
 
-                    recdate = DateValue(created)
+                        recdate = DateValue(created)
+                    Catch ex As Exception
+                        WriteLogEntry(newName & " invalid created date " & dr("Created") & String.Empty)
+                        prevDocNo = DocNumber
+                        Continue For
+                    End Try
                     ' In the Format pattern "\\" is a literal backslash, so 15 Jan 2008 gives
                     ' "2008\Jan\15" and the path "<dept>\2008\Jan\15". MMM is the abbreviated
                     ' month name of the current culture, so folder names follow the machine's
@@ -513,8 +522,7 @@ Partial Public Class frmMain
                     Dim dirImagesDest As String = destRoot & destRelPath
 
                     If Not Directory.Exists(dirImagesDest) Then Directory.CreateDirectory(dirImagesDest)
-                    ' Images are looked for only directly in the source base folder, not in the
-                    ' subfolder that held the data file.
+                    ' Images are looked for only directly in the folder that held the data file.
                     For Each flImg As FileInfo In dirDocImages.GetFiles("*.TIF", SearchOption.TopDirectoryOnly)
                         UpdateStatus("Converting images for document " & DocNumber, False)
                         If flImg.Name = filename Then
