@@ -83,9 +83,9 @@ Partial Public Class frmMain
 
             ' Each DOC row is joined to its delivery, note and location rows. Because these are
             ' left joins, a document with several DELIVER, NOTES or Location rows comes back once
-            ' per combination. The fee subquery sums DOCFEES per document and keeps only positive
-            ' totals, so a document with no fees, or a zero or negative sum, reads DocFee as
-            ' DBNull.
+            ' per combination, and only its first row is converted. The fee subquery sums DOCFEES
+            ' per document and keeps only positive totals, so a document with no fees, or a zero or
+            ' negative sum, reads DocFee as DBNull.
             strData = _
                 "SELECT " & _
                 "dbo.DOC.*,DocFee, " & _
@@ -106,8 +106,10 @@ Partial Public Class frmMain
                 "LEFT JOIN (SELECT SUM([fee]) AS DocFee, doc_no FROM dbo.DOCFEES GROUP BY doc_no HAVING SUM([fee]) > 0) AS FeeTable ON DOC.doc_no = FeeTable.doc_no"
             comSelect.CommandText = strData
             drCursor = comSelect.ExecuteReader
+            Dim convertedDocs As New HashSet(Of String)
 
             While drCursor.Read
+                If Not convertedDocs.Add(drCursor("doc_no") & String.Empty) Then Continue While
                 ' dDoc collects raw values under destination field names.
                 ' DocumentTextCleaner.Clean turns them into the CleanedUpDocument used below.
                 Dim dDoc As New List(Of DirtyFieldData)

@@ -55,6 +55,7 @@ Partial Public Class frmMain
                 End If
 
                 strUser = String.Empty
+                lngUserID = 0
                 If Not IsDBNull(objReader("UserName")) Then
                     strUser = Trim(objReader("UserName"))
                     lngUserID = GetUserID(conDest, strUser)

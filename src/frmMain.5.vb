@@ -77,7 +77,7 @@ Partial Public Class frmMain
             Try
                 Subdivisions.StoreSubdivision(newSub)
             Catch ex As Exception
-
+                WriteLogEntry(sSubCode + "> exception occurred writing Subdivision record")
             End Try
 
         End While
@@ -101,6 +101,8 @@ Partial Public Class frmMain
             Dim intSubID As Integer
 
             If Not IsDBNull(rdrSrc("subd_code")) Then sSubCode = Trim(rdrSrc("subd_code"))
+            ' Codes are looked up as the first pass stored them, cut to 10 characters.
+            If sSubCode.Length > 10 Then sSubCode = sSubCode.Substring(0, 10)
             intSubID = GetSubIDByCode(conDest, sSubCode)
 
             If Not IsDBNull(rdrSrc("block")) Then sBlock = Trim(rdrSrc("block"))
@@ -395,7 +397,7 @@ Partial Public Class frmMain
             Try
                 Customers.StoreCustomer(newCustomer)
             Catch ex As Exception
-
+                WriteLogEntry(customerCleaned.CustName + "> exception occurred writing Customer record")
             End Try
 
         End While

@@ -290,7 +290,8 @@ Partial Public Class frmMain
                 ' Path: <base>\<rev location>\<document guid>.FDD\<revision>.REV\Files\
                 imgDirectory = baseDirectory & revLocation & "\" & revNumber & "\" & strPath & "\Files\"
                 If docID > 0 Then
-                    created = GetRecordDate(conDest, docID)
+                    ' A document without a record date has its images under <dept>\0001\Jan\01.
+                    created = GetRecordDate(conDest, docID).GetValueOrDefault()
                     ' In the format string "\\" yields a literal backslash, so a record dated 5
                     ' March 2011 in department "Legal" gives "Legal\2011\Mar\05". The month
                     ' abbreviation follows the current culture.

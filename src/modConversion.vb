@@ -223,7 +223,7 @@ Module modConversion
     End Function
 
     ''' <summary>
-    ''' When no document matches, ExecuteScalar returns Nothing, so the result has no value.
+    ''' When no document matches, or its RecordDateTime is NULL, the result has no value.
     ''' </summary>
     Public Function GetRecordDate(con As OleDbConnection, ByVal docid As Integer) As Nullable(Of Date)
 
@@ -233,7 +233,8 @@ Module modConversion
         Dim recDate As Nullable(Of Date)
         Dim strSQL As String = "SELECT RecordDateTime FROM Documents WHERE DocID = " & docid
         cmd.CommandText = strSQL
-        recDate = cmd.ExecuteScalar
+        Dim value As Object = cmd.ExecuteScalar
+        If Not IsDBNull(value) Then recDate = value
 
         cmd.Dispose()
         If recDate.HasValue Then

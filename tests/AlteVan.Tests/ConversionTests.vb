@@ -13,14 +13,15 @@ Public Class ConversionTests
         Dim folder As String = NewFolder()
         MakeSource(folder,
             "INSERT INTO DOC VALUES (1, '2020-001', '2020-01-02', '2020-01-05', '10:15:00 AM', 'WD', 'F-1', '150000', 3);" &
-            "INSERT INTO DOC VALUES (2, '2020-002', '2020-01-03', '2020-01-06', NULL, 'ZZNEW', NULL, NULL, NULL);" &
+            "INSERT INTO DOC VALUES (2, '2020-002', '1700-01-03', '2020-01-06', NULL, 'ZZNEW', NULL, NULL, NULL);" &
             "INSERT INTO DOCFEES VALUES (1, 10), (1, 15), (2, 0);" &
             "INSERT INTO Location VALUES (1, 'B12', 'P34');" &
             "INSERT INTO DELIVER VALUES (1, 'SMITH TITLE', '1 MAIN ST', NULL, 'AMES', 'IA', '50010', '2020-01-10');" &
-            "INSERT INTO NOTES VALUES (2, 'REFILED');" &
+            "INSERT INTO NOTES VALUES (2, 'REFILED'), (1, 'FIRST'), (1, 'SECOND');" &
             "INSERT INTO WorkhorseActivityLog (LogID, ModuleID, ActivityID, UserName) VALUES " &
             "(1, 500, 107, 'CLERK1'), (2, 500, 118, 'CLERK2'), (3, 500, 109, 'CLERK1'), (4, 500, 200, 'OTHER');")
-        MakeDestination(folder, "INSERT INTO Instruments (Name, Code) VALUES ('WARRANTY DEED', 'WD');")
+        MakeDestination(folder, "INSERT INTO Instruments (Name, Code) VALUES ('WARRANTY DEED', 'WD');" &
+                                "INSERT INTO Documents (DocNumber, DepartmentID) VALUES ('1999-001', 1);")
         Dim form As frmMain = PrepareForm(folder)
         form.chkDocs.Checked = True
 
@@ -35,6 +36,7 @@ Public Class ConversionTests
         Assert.Equal(receipt, GetReceiptIdFromDocument(con, paid))
         Assert.Equal(0, GetReceiptIdFromDocument(con, unpaid))
         Assert.Equal(#1/5/2020 10:15:00 AM#, GetRecordDate(con, paid).Value)
+        Assert.False(GetRecordDate(con, GetDocID(con, "1999-001")).HasValue)
         Assert.Equal(150000D, GetConsideration(con, paid))
         Assert.Equal("F-1", GetFileNumber(con, paid))
         Assert.Equal("REFILED", GetDocNotes(con, unpaid))
@@ -54,6 +56,7 @@ Public Class ConversionTests
         Assert.Equal({"Charge|1|-25|" & item & "|" & paid, "Cash|0|25|" & item & "|" & paid},
                      Rows(folder, "SELECT PaymentType, AccountID, Amount, ReceiptItemID, DocID FROM Transactions ORDER BY TransactionID"))
         Assert.Equal(2, Rows(folder, "SELECT ItemID FROM EventLogs WHERE Title = 'Converted' AND ItemType = 2").Count)
+        Assert.Equal({"01/06/2020 00:00:00"}, Rows(folder, "SELECT DocDate FROM Documents WHERE DocID = " & unpaid))
         Assert.StartsWith("Conversion finished", form.lblStatus.Text)
     End Sub
 
@@ -64,7 +67,7 @@ Public Class ConversionTests
             "INSERT INTO WorkhorseActivity VALUES (500, 107, 'ADD DOCUMENT'), (500, 108, 'EDIT DOCUMENT'), (500, 300, 'PRINT');" &
             "INSERT INTO WorkhorseActivityLog (LogID, ModuleID, ActivityID, UserName, TimeDate, StationName, PrimaryKeyString) VALUES " &
             "(1, 500, 107, 'CLERK1', '2020-01-05 10:00:00', 'WS1', '2020-001'), (2, 500, 108, 'CLERK1', '2020-01-06 11:30:00', 'WS1', '2020-001'), " &
-            "(3, 500, 300, 'CLERK1', '2020-01-07 09:00:00', 'WS1', '2020-001');")
+            "(3, 500, 300, 'CLERK1', '2020-01-07 09:00:00', 'WS1', '2020-001'), (4, 500, 108, NULL, '2020-01-08 09:00:00', 'WS2', '2020-001');")
         MakeDestination(folder, TwoDocuments & "INSERT INTO Users (UserName) VALUES ('CLERK1');")
         Dim form As frmMain = PrepareForm(folder)
         form.chkEvents.Checked = True
@@ -72,7 +75,8 @@ Public Class ConversionTests
         Convert(form)
 
         Assert.Equal({"Created|Document 2020-001 was created.|2|1|1|WS1|01/05/2020 10:00:00",
-                      "Modified|Document 2020-001 was modified by user.|2|1|1|WS1|01/06/2020 11:30:00"},
+                      "Modified|Document 2020-001 was modified by user.|2|1|1|WS1|01/06/2020 11:30:00",
+                      "Modified|Document 2020-001 was modified by user.|2|1|0|WS2|01/08/2020 09:00:00"},
                      Rows(folder, "SELECT Title, Details, ItemType, ItemID, UserID, WorkStation, EventDateTime FROM EventLogs ORDER BY EventLogID"))
     End Sub
 
@@ -123,34 +127,38 @@ Public Class ConversionTests
     Public Sub SubdivisionsGetAUnitForEachLotOfTheirRange()
         Dim folder As String = NewFolder()
         MakeSource(folder,
-            "INSERT INTO SUBDCODE VALUES ('OAK', 'OAKWOOD'), ('ELM', 'ELM PARK');" &
-            "INSERT INTO SUBDBLOCKS VALUES ('OAK', '1', '1', '3', NULL, NULL), ('ELM', '2', '5', '9', 'A', 'B'), ('ELM', '3', '9', '2', NULL, NULL);")
-        MakeDestination(folder)
+            "INSERT INTO SUBDCODE VALUES ('OAK', 'OAKWOOD'), ('ELM', 'ELM PARK'), ('OAKWOODHILLS', 'OAKWOOD HILLS'), ('DUP', 'DUPLICATE');" &
+            "INSERT INTO SUBDBLOCKS VALUES ('OAK', '1', '1', '3', NULL, NULL), ('ELM', '2', '5', '9', 'A', 'B'), ('ELM', '3', '9', '2', NULL, NULL), " &
+            "('OAKWOODHILLS', '4', '1', NULL, NULL, NULL);")
+        MakeDestination(folder, "CREATE UNIQUE INDEX SubCodes ON Subdivisions (SubCode); INSERT INTO Subdivisions (SubCode) VALUES ('DUP');")
         Dim form As frmMain = PrepareForm(folder)
         form.chkSubdiv.Checked = True
 
-        Convert(form)
+        Dim log As String = Convert(form)
 
         Dim con As Object = OpenDestination(folder)
         Dim oak As Integer = GetSubIDByCode(con, "OAK")
         Dim elm As Integer = GetSubIDByCode(con, "ELM")
+        Dim hills As Integer = GetSubIDByCode(con, "OAKWOODHIL")
         Assert.Equal(elm, GetSubID(con, "ELM PARK"))
         con.Close()
-        Assert.Equal({oak & "|1|1", oak & "|1|2", oak & "|1|3", elm & "|2|A", elm & "|2|B", elm & "|3|9"},
+        Assert.Equal({oak & "|1|1", oak & "|1|2", oak & "|1|3", elm & "|2|A", elm & "|2|B", elm & "|3|9", hills & "|4|1"},
                      Rows(folder, "SELECT SubdivisionID, Block, Lot FROM SubdivisionUnits ORDER BY SubdivisionUnitID"))
+        Assert.Contains("DUP> exception occurred writing Subdivision record", log)
     End Sub
 
     <Fact>
     Public Sub CustomersGetTheirNameBuiltFromItsParts()
         Dim folder As String = NewFolder()
         MakeSource(folder,
-            "INSERT INTO CUSTOMER VALUES (1, 'DOE', 'JANE', 'Q', 'JR', '1 ELM ST', NULL, 'AMES', 'IA', '50010'), (2, 'ACME TITLE', NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL);" &
+            "INSERT INTO CUSTOMER VALUES (1, 'DOE', 'JANE', 'Q', 'JR', '1 ELM ST', NULL, 'AMES', 'IA', '50010'), (2, 'ACME TITLE', NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL), " &
+            "(3, 'OLD CO', NULL, NULL, NULL, NULL, NULL, NULL, NULL, NULL);" &
             "INSERT INTO CONTACT_INFO VALUES (1, 'BOB', 'MANAGER', '555-1234', '555-9999', 'bob@example.com');")
-        MakeDestination(folder)
+        MakeDestination(folder, "CREATE UNIQUE INDEX ExternalIDs ON Customers (ExternalID); INSERT INTO Customers (ExternalID) VALUES ('3');")
         Dim form As frmMain = PrepareForm(folder)
         form.chkCust.Checked = True
 
-        Convert(form)
+        Dim log As String = Convert(form)
 
         Dim con As Object = OpenDestination(folder)
         Dim jane As Integer = GetCustomerID(con, "JANE Q DOE JR")
@@ -158,6 +166,7 @@ Public Class ConversionTests
         con.Close()
         Assert.Equal({"1 ELM ST||AMES|IA|50010|BOB|MANAGER|555-1234|555-9999|bob@example.com|1"},
                      Rows(folder, "SELECT Address1, Address2, City, State, Zip, Contact, Notes, Phone, Fax, Email, ExternalID FROM Customers WHERE CustomerID = " & jane))
+        Assert.Contains("OLD CO> exception occurred writing Customer record", log)
     End Sub
 
     <Fact>
