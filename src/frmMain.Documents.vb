@@ -378,8 +378,8 @@ Partial Public Class frmMain
                 End If
 
                 'add a doc record
-                Dim strDateCreated As Date = Now.Date + Now.TimeOfDay
-                Dim strDateModified As Date = Now.Date + Now.TimeOfDay
+                Dim dtDateCreated As Date = Now.Date + Now.TimeOfDay
+                Dim dtDateModified As Date = Now.Date + Now.TimeOfDay
                 Dim intCreatorID As Integer = 0
                 Dim lstDocs As New List(Of Document)
                 Dim doc As New Document()
@@ -390,8 +390,8 @@ Partial Public Class frmMain
                 doc.Consideration = cleanedDoc.Consideration
                 doc.Notes = cleanedDoc.Notes
                 doc.CreatorID = cleanedDoc.UserID
-                doc.DateCreated = strDateCreated
-                doc.DateModified = strDateModified
+                doc.DateCreated = dtDateCreated
+                doc.DateModified = dtDateModified
                 doc.DateReturned = cleanedDoc.ReturnDate
                 doc.DateValidated = ValDate
                 doc.Pages = intNumberOfPages

@@ -281,7 +281,7 @@ Partial Public Class frmMain
             dad.Fill(dtbTRS)
             ' Reset for each lot, so the pattern covers only the quarter rows of this township,
             ' range, section and lot.
-            Dim strTemp As String = String.Empty
+            Dim strQuarters As String = String.Empty
             For Each drowGovtLot In dtbTRS.Rows
                 strQ = String.Empty
                 strQQ = String.Empty
@@ -324,18 +324,18 @@ Partial Public Class frmMain
                 ' Each row's divisions are joined smallest first and the rows are comma separated,
                 ' so q "NE", qq "SW" on two rows with qqq empty gives "SW4NE4,SW4NE4" when both
                 ' rows match.
-                If Not String.IsNullOrEmpty(strTemp) Then
-                    strTemp = strTemp & "," & strQQQ & strQQ & strQ
+                If Not String.IsNullOrEmpty(strQuarters) Then
+                    strQuarters = strQuarters & "," & strQQQ & strQQ & strQ
                 Else
-                    strTemp = strQQQ & strQQ & strQ
+                    strQuarters = strQQQ & strQQ & strQ
                 End If
             Next
 
-            ' The pattern is built even when no quarter rows were found, in which case strTemp is
-            ' still empty.
+            ' The pattern is built even when no quarter rows were found, in which case strQuarters
+            ' is still empty.
             Dim objPattern As New PatternProvider(ResolutionModes.Medium)
             ' The pattern's Int64 form is stored in the bigint LegalCompare column.
-            lngCompareValue = objPattern.GetPattern(strTemp).ToInt64
+            lngCompareValue = objPattern.GetPattern(strQuarters).ToInt64
 
             UpdateStatus("Converting government lots for township " & strTownship & " range " & strRange & " section " & strSection, False)
             ' intTRSID and lngCompareValue are numbers and go in unquoted, and only the lot text

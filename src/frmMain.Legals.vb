@@ -21,10 +21,11 @@ Partial Public Class frmMain
     ''' </summary>
     Public Sub ConvertLegals(conSrc As OleDbConnection, conDest As OleDbConnection)
 
-        ' iCount and iDocNum are shared by both passes. When the platted pass starts, iDocNum
-        ' still holds the last unplatted document number and iCount its last position.
+        ' iCount and strLastDocNumber are shared by both passes. When the platted pass starts,
+        ' strLastDocNumber still holds the last unplatted document number and iCount its last
+        ' position.
         Dim iCount As Integer
-        Dim iDocNum As String
+        Dim strLastDocNumber As String
 
         Dim cmdExisting As New OleDbCommand
         Dim cmdChecks As New OleDbCommand
@@ -101,7 +102,7 @@ Partial Public Class frmMain
             Dim strRangeDir As String
             Dim strRangeDir2 As String
             Dim strTemp As String
-            Dim oExistingLot As CleanedUpLegal
+            Dim oExistingLegal As CleanedUpLegal
             Dim oDirtyFields As DirtyFieldData
             Dim oDirtyFieldsCollection As List(Of DirtyFieldData)
             Dim iCityID As Integer
@@ -134,7 +135,7 @@ Partial Public Class frmMain
 
             ' Numbering restarts for each new document. For example, rows for doc A, A, B get
             ' LegalSort 1, 2 and then 1. The comparison uses user_doc_no, not doc_no.
-            If strDocNumber <> iDocNum Then
+            If strDocNumber <> strLastDocNumber Then
                 iCount = 0
             End If
             iCount = iCount + 1
@@ -393,41 +394,41 @@ Partial Public Class frmMain
             oDirtyFieldsCollection.Add(oDirtyFields)
 
             'Call the text cleaning method in the module to clean the dirty legal data
-            oExistingLot = LegalTextCleaner.Clean(oDirtyFieldsCollection)
+            oExistingLegal = LegalTextCleaner.Clean(oDirtyFieldsCollection)
 
             Dim oUtil As New Util()
             Dim oPatternProvider As PatternProvider
-            Dim l As Long
+            Dim lngCompareValue As Long
 
             oPatternProvider = New PatternProvider(ResolutionModes.Intellegent)
             ' For unplatted legals, LegalCompare is the Int64 form of the pattern found in the
             ' cleaned legal text. Platted legals store 0.
-            l = oPatternProvider.GetPattern(oExistingLot.Legal).ToInt64
+            lngCompareValue = oPatternProvider.GetPattern(oExistingLegal.Legal).ToInt64
 
             UpdateStatus("Converting unplatted legal " & iCount & " for doc " & strDocNumber, False)
 
             ' In this pass CityID and SubdivisionID are always 0. SurveyName, AbstractNumber and
             ' Page are fixed empty or 0 in both passes.
-            Dim oLot As New ConversionStorage.Domain.Legal With _
+            Dim oLegal As New ConversionStorage.Domain.Legal With _
             {.DocID = iDocID, _
              .CityID = iCityID, _
              .SubdivisionID = iSubID, _
-             .Lot = oExistingLot.Lot, _
-             .Block = oExistingLot.Block, _
-             .Twp = oExistingLot.Twp, _
-             .Rge = oExistingLot.Rge, _
-             .Sec = oExistingLot.Sec, _
-               .Legal = oExistingLot.Legal, _
-               .Notes = oExistingLot.Notes, _
-             .Custom1 = oExistingLot.Custom1, .Custom2 = oExistingLot.Custom2, .Custom3 = oExistingLot.Custom3, _
+             .Lot = oExistingLegal.Lot, _
+             .Block = oExistingLegal.Block, _
+             .Twp = oExistingLegal.Twp, _
+             .Rge = oExistingLegal.Rge, _
+             .Sec = oExistingLegal.Sec, _
+               .Legal = oExistingLegal.Legal, _
+               .Notes = oExistingLegal.Notes, _
+             .Custom1 = oExistingLegal.Custom1, .Custom2 = oExistingLegal.Custom2, .Custom3 = oExistingLegal.Custom3, _
                 .LegalSort = iCount, .SurveyName = String.Empty, .AbstractNumber = 0, .Page = 0, _
-                .LegalCompare = l}
+                .LegalCompare = lngCompareValue}
 
             ' A DocID of zero or less is treated as "no matching document". The legal is logged
             ' and not stored, but it still advanced iCount.
             If iDocID > 0 Then
                 Try
-                    ConversionStorage.DataController.legals.StoreLegal(oLot)
+                    ConversionStorage.DataController.legals.StoreLegal(oLegal)
                 Catch ex As Exception
                     WriteLogEntry(strDocNumber & "> exception occurred writing legal record: " & ex.Message)
                 Finally
@@ -440,7 +441,7 @@ Partial Public Class frmMain
             End If
 
             ' The number is kept so the next row can tell whether it starts a new document.
-            iDocNum = strDocNumber
+            strLastDocNumber = strDocNumber
 
         End While
 
@@ -536,7 +537,7 @@ Partial Public Class frmMain
             ' for that DocID instead of from 0, and the next legal gets that value plus one. If
             ' the first platted row has the same document number as the last unplatted row, no
             ' lookup is made and counting simply continues from the unplatted pass.
-            If strDocNumber <> iDocNum Then
+            If strDocNumber <> strLastDocNumber Then
                 iCount = GetLegalSort(conDest, iDocID)
             End If
             iCount = iCount + 1
@@ -813,7 +814,7 @@ Partial Public Class frmMain
             UpdateStatus("Converting platted legal " & iCount & " for doc " & strDocNumber, False)
 
             'Package the clean legal data and write the legal to the destination database
-            Dim oLot As New ConversionStorage.Domain.Legal With _
+            Dim oLegal As New ConversionStorage.Domain.Legal With _
             {.DocID = iDocID, .CityID = iCityID, .SubdivisionID = iSubID, .Lot = oExistingLegal.Lot, .Block = oExistingLegal.Block, _
              .Twp = oExistingLegal.Twp, .Rge = oExistingLegal.Rge, .Sec = If(oExistingLegal.Sec = "00", String.Empty, oExistingLegal.Sec), .Legal = oExistingLegal.Legal, .Notes = oExistingLegal.Notes, _
              .Custom1 = oExistingLegal.Custom1, .Custom2 = oExistingLegal.Custom2, .Custom3 = oExistingLegal.Custom3, .LegalSort = iCount, _
@@ -822,7 +823,7 @@ Partial Public Class frmMain
 
             If iDocID > 0 Then
                 Try
-                    ConversionStorage.DataController.legals.StoreLegal(oLot)
+                    ConversionStorage.DataController.legals.StoreLegal(oLegal)
                 Catch ex As Exception
                     WriteLogEntry(strDocNumber & "> exception occurred writing legal record: " & ex.Message)
                 Finally
@@ -832,7 +833,7 @@ Partial Public Class frmMain
                 WriteLogEntry("No document found for legal entry")
             End If
 
-            iDocNum = strDocNumber
+            strLastDocNumber = strDocNumber
 
         End While
 

@@ -18,7 +18,7 @@ Partial Public Class frmMain
         Dim cmdDest As New OleDbCommand()
         Dim adSrc As New OleDbDataAdapter()
         Dim rdrSrc As OleDbDataReader
-        Dim dtParties As New DataTable()
+        Dim dtSubdivisions As New DataTable()
         Dim objUtil As New Util()
         Dim sSQL As String
 
@@ -29,7 +29,7 @@ Partial Public Class frmMain
 
         cmdSrc.CommandText = sSQL
         adSrc.SelectCommand = cmdSrc
-        adSrc.Fill(dtParties)
+        adSrc.Fill(dtSubdivisions)
 
         ' Retrieve the records from dbo.SUBDCODE
         ' and INSERT INTO Subdivision
@@ -178,7 +178,7 @@ Partial Public Class frmMain
         Dim cmdDest As New OleDbCommand()
         Dim adSrc As New OleDbDataAdapter()
         Dim rdrSrc As OleDbDataReader
-        Dim dtParties As New DataTable()
+        Dim dtCustomers As New DataTable()
         Dim sSQL As String
 
         cmdSrc.Connection = conSrc
@@ -191,7 +191,7 @@ Partial Public Class frmMain
 
         cmdSrc.CommandText = sSQL
         adSrc.SelectCommand = cmdSrc
-        adSrc.Fill(dtParties)
+        adSrc.Fill(dtCustomers)
 
         ' Retrieve the records from dbo.CUSTOMER
         ' and INSERT INTO Customer
@@ -425,7 +425,7 @@ Partial Public Class frmMain
         Dim listDirectParties As New List(Of Party)
         Dim listReverseParties As New List(Of Party)
         Dim intTotal As Integer
-        Dim intI As Integer
+        Dim intPreviousPartyType As Integer
 
         cmdSrc.Connection = conSrc
         cmdDest.Connection = conDest
@@ -444,9 +444,8 @@ Partial Public Class frmMain
         ' so they are paired up with the string IDs
 
         rdrSrc = cmdSrc.ExecuteReader()
-        ' From here on intI holds the previous row's party type, not a row counter. It starts at
-        ' 0.
-        intI = 0
+        ' The first row is compared with party type 0.
+        intPreviousPartyType = 0
 
         While rdrSrc.Read()
 
@@ -458,14 +457,14 @@ Partial Public Class frmMain
             Dim intPartyType As Integer
             Dim strDocNumber As String
             Dim sSourceCol, sPreviousDocNumber As String
-            Dim intSubID As Integer
+            Dim intDocID As Integer
             Dim sSQLFindDocID As String
 
             sSourceCol = "user_doc_no"
             strDocNumber = String.Empty
 
             If Not IsDBNull(rdrSrc(sSourceCol)) Then strDocNumber = Trim(rdrSrc(sSourceCol))
-            intSubID = GetDocID(conDest, strDocNumber)
+            intDocID = GetDocID(conDest, strDocNumber)
 
             Dim docDirty As New DirtyFieldData()
             docDirty.DataType = ConvertedDataType.String
@@ -567,7 +566,7 @@ Partial Public Class frmMain
             If strDocNumber <> sPreviousDocNumber Then
                 intSortOrder = 0
             Else
-                If intPartyType <> intI Then
+                If intPartyType <> intPreviousPartyType Then
                     intSortOrder = 0
                 End If
             End If
@@ -582,7 +581,7 @@ Partial Public Class frmMain
             Dim partyCleaned As CleanedUpParty = PartyTextCleaner.Clean(listDirtyFieldData)
 
             Dim newParty As Party = New Party() With {
-                .DocumentID = intSubID,
+                .DocumentID = intDocID,
                 .PartyName = partyCleaned.PartyName,
                 .PartyType = partyCleaned.PartyType,
                 .SortOrder = partyCleaned.SortOrder
@@ -596,7 +595,7 @@ Partial Public Class frmMain
 
             ' A party is stored only when a positive document ID was found. Otherwise the party is
             ' logged and skipped.
-            If intSubID > 0 Then
+            If intDocID > 0 Then
 
                 Try
                     Parties.StoreParty(newParty)
@@ -614,7 +613,7 @@ Partial Public Class frmMain
 
             ' Both values are saved for the next row's numbering check.
             sPreviousDocNumber = strDocNumber
-            intI = intPartyType
+            intPreviousPartyType = intPartyType
 
         End While
 

@@ -103,12 +103,12 @@ Partial Public Class frmMain
 
     ''' <summary>
     ''' Shows the message in lblStatus and paints it at once, as the conversion loops are long. When
-    ''' flag is True the message is also written to the log.
+    ''' writeToLog is True the message is also written to the log.
     ''' </summary>
-    Public Sub UpdateStatus(ByVal message As String, ByVal flag As Boolean)
+    Public Sub UpdateStatus(ByVal message As String, ByVal writeToLog As Boolean)
         lblStatus.Text = message
         lblStatus.Refresh()
-        If flag Then WriteLogEntry(message)
+        If writeToLog Then WriteLogEntry(message)
     End Sub
 
     ''' <summary>
@@ -190,9 +190,9 @@ Partial Public Class frmMain
         Dim baseDirectory As String
         Dim archiveNumber As String
         Dim departmentName As String
-        Dim revNumber As String
-        Dim strPath As String
-        Dim imageFile As String
+        Dim documentFolder As String
+        Dim revisionFolder As String
+        Dim paddedPageNumber As String
         Dim year As Integer
         Dim imgSearch As String
         Dim pageNumber As Integer
@@ -245,17 +245,17 @@ Partial Public Class frmMain
                     baseDirectory += "\"
                 End If
                 revLocation = String.Empty
-                revNumber = String.Empty
-                strPath = String.Empty
+                documentFolder = String.Empty
+                revisionFolder = String.Empty
                 fileName = String.Empty
-                imageFile = String.Empty
+                paddedPageNumber = String.Empty
                 pageNumber = 0
-                ' PageNo 7 gives pageNumber 7 and imageFile "0007". A null PageNo leaves 0 and an
-                ' empty string.
+                ' PageNo 7 gives pageNumber 7 and paddedPageNumber "0007". A null PageNo leaves 0 and
+                ' an empty string.
                 If Not IsDBNull(drSearch.Item("PageNo")) Then
-                    imageFile = drSearch.Item("PageNo").ToString
-                    pageNumber = Val(imageFile & "")
-                    imageFile = imageFile.PadLeft(4, "0")
+                    paddedPageNumber = drSearch.Item("PageNo").ToString
+                    pageNumber = Val(paddedPageNumber & "")
+                    paddedPageNumber = paddedPageNumber.PadLeft(4, "0")
                 End If
 
                 archiveNumber = String.Empty
@@ -270,12 +270,12 @@ Partial Public Class frmMain
                 ' zero-padded to eight digits.
                 revLocation = revLocation.PadLeft(8, "0")
 
-                revNumber = Trim(drSearch.Item("DocGUID")) & ".FDD"
+                documentFolder = Trim(drSearch.Item("DocGUID")) & ".FDD"
 
-                strPath = drSearch.Item("StorageRev").ToString()
+                revisionFolder = drSearch.Item("StorageRev").ToString()
 
                 ' StorageRev 3 becomes "00000003.REV".
-                strPath = strPath.PadLeft(8, "0") & ".REV"
+                revisionFolder = revisionFolder.PadLeft(8, "0") & ".REV"
 
                 ' Without an archive number docID is 0, so the row also reaches the "no document
                 ' found" log entry below and is logged twice.
@@ -288,7 +288,7 @@ Partial Public Class frmMain
                 End If
 
                 ' Path: <base>\<rev location>\<document guid>.FDD\<revision>.REV\Files\
-                imgDirectory = baseDirectory & revLocation & "\" & revNumber & "\" & strPath & "\Files\"
+                imgDirectory = baseDirectory & revLocation & "\" & documentFolder & "\" & revisionFolder & "\Files\"
                 If docID > 0 Then
                     ' A document without a record date has its images under <dept>\0001\Jan\01.
                     created = GetRecordDate(conDest, docID).GetValueOrDefault()
@@ -311,7 +311,7 @@ Partial Public Class frmMain
                             End If
                             ' Archive "A123" with page 7 gives "A123-0007.tif". A null PageNo
                             ' gives "A123-.tif", so such pages share one name.
-                            strName = archiveNumber & "-" & imageFile & ".tif"
+                            strName = archiveNumber & "-" & paddedPageNumber & ".tif"
                             ' Only the file named exactly as SourceFileName is handled. Exit For
                             ' below stops after the first match, so one source row yields at most
                             ' one image.
