@@ -14,7 +14,6 @@ Public Class DocumentTextCleaner
                 Case "DocNumber"
                     docNumber = dfd.SingleValue
                     doc.DocNumber = docNumber
-                    doc.DocNumber = dfd.SingleValue
 
                 Case "InstrumentCode"
                     Dim newInstrumentCode As String = dfd.SingleValue

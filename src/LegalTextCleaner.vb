@@ -51,10 +51,7 @@ Public Class LegalTextCleaner
 
                     ' Val followed by ToString drops leading zeros, so "007" becomes "7" and "000"
                     ' becomes "0". Non-numeric text such as "12N" is kept as is.
-                    If IsNumeric(newTwp) Then
-                        Dim twp_IntegerIndex As Double = Val(newTwp + "")
-                        newTwp = twp_IntegerIndex.ToString
-                    End If
+                    If IsNumeric(newTwp) Then newTwp = Val(newTwp).ToString
 
                     ' A zero township is stored as empty.
                     If newTwp = "0" Then newTwp = String.Empty
@@ -67,10 +64,7 @@ Public Class LegalTextCleaner
                 Case "Rge"
                     Dim newRge As String = dfd.SingleValue
                     ' Same rule as Twp: "012" becomes "12", and zero becomes empty.
-                    If IsNumeric(newRge) Then
-                        Dim rge_IntegerIndex As Double = Val(newRge + "")
-                        newRge = rge_IntegerIndex.ToString
-                    End If
+                    If IsNumeric(newRge) Then newRge = Val(newRge).ToString
                     If newRge = "0" Then newRge = String.Empty
                     If newRge.Length > 7 Then
                         frmMain.WriteLogEntry(docnumber + "> truncating Rge " + newRge)

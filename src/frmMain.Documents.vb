@@ -297,7 +297,7 @@ Partial Public Class frmMain
                         strConsideration = Trim(drCursor(strCurrentField))
                         ' Val reads only the leading number of the text. A consideration with no
                         ' leading digits becomes 0 instead of raising an error.
-                        decConsideration = Val(strConsideration & "")
+                        decConsideration = Val(strConsideration)
                     End If
                     Dim pConsideration As New DirtyFieldData
                     pConsideration.DataType = ConvertedDataType.Numeric
@@ -381,7 +381,6 @@ Partial Public Class frmMain
                 Dim dtDateCreated As Date = Now.Date + Now.TimeOfDay
                 Dim dtDateModified As Date = Now.Date + Now.TimeOfDay
                 Dim intCreatorID As Integer = 0
-                Dim lstDocs As New List(Of Document)
                 Dim doc As New Document()
                 doc.DocNum = cleanedDoc.DocNumber
                 doc.DocDate = cleanedDoc.DocDate
@@ -411,9 +410,7 @@ Partial Public Class frmMain
                 doc.TitleNumber = String.Empty
                 doc.ReleasedBy = String.Empty
                 doc.ReceiptID = intReceiptID
-                Dim d As Document = doc
-                lstDocs.Add(d)
-                DataController.Documents.StoreDocument(d)
+                DataController.Documents.StoreDocument(doc)
 
                 ' The same rule applies to Documents: this id links the event log entry, the
                 ' instrument link, the receipt item and both transactions to the new document.
@@ -427,7 +424,7 @@ Partial Public Class frmMain
                 With evtlog
                     .Title = "Converted"
                     .Details = "Document " & strDocNumber & " was converted into Document Pro."
-                    .ItemType = 2
+                    .ItemType = ItemType.Document
                     .EventDateTime = CDate(Now.ToLongTimeString & " " & Now.ToShortDateString)
                     .UserID = 1
                     .ItemID = intCreatedDocumentID
@@ -448,8 +445,7 @@ Partial Public Class frmMain
                     inst.BookTypeID = 0
                     inst.Party1 = String.Empty
                     inst.Party2 = String.Empty
-                    Dim i As Instrument = inst
-                    DataController.Instruments.StoreInstrument(i)
+                    DataController.Instruments.StoreInstrument(inst)
                     intInstID = GetInstIDByCode(conDest, strInstCode)
                     WriteLogEntry(strDocNumber & "> Instrument not found. Added new instrument using code " & strInstCode & " for the name and code fields.")
                 End If
@@ -459,8 +455,8 @@ Partial Public Class frmMain
 
                 ' Book and page come from the Location join and stay empty when no location row
                 ' matched.
-                If Not IsDBNull(drCursor("Book")) Then strBook = Trim(drCursor("Book")).ToString
-                If Not IsDBNull(drCursor("Page")) Then strPage = Trim(drCursor("Page")).ToString
+                If Not IsDBNull(drCursor("Book")) Then strBook = Trim(drCursor("Book"))
+                If Not IsDBNull(drCursor("Page")) Then strPage = Trim(drCursor("Page"))
 
                 'add a link record
                 Dim di As New DocumentInstrument
@@ -486,8 +482,7 @@ Partial Public Class frmMain
                     ritm.DocID = intCreatedDocumentID
                     ritm.InstrumentID = intInstID
                     ritm.ChargeTotal = decAmountPaid
-                    Dim r As ReceiptItem = ritm
-                    rctItms.Add(r)
+                    rctItms.Add(ritm)
                     DataController.receiptitem.StoreReceiptItems(rctItms)
 
                     ' The value is taken as the id of the single receipt item stored just above.
@@ -507,8 +502,7 @@ Partial Public Class frmMain
                     tran.AccountID = 1
                     tran.Amount = decAmountPaid * -1
                     tran.PaymentType = "Charge"
-                    Dim t1 As Transaction = tran
-                    trans.Add(t1)
+                    trans.Add(tran)
 
                     tran = New Transaction
                     tran.ReceiptID = intReceiptID
@@ -517,8 +511,7 @@ Partial Public Class frmMain
                     tran.AccountID = 0
                     tran.Amount = decAmountPaid
                     tran.PaymentType = "Cash"
-                    Dim t2 As Transaction = tran
-                    trans.Add(t2)
+                    trans.Add(tran)
                     DataController.transaction.StoreTransactions(trans)
 
 

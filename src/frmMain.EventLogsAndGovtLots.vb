@@ -197,7 +197,6 @@ Partial Public Class frmMain
         Dim dad As New OleDbDataAdapter
         Dim objReader As OleDbDataReader
         Dim dtbGovtLots As New DataTable
-        Dim intID As Integer
         Dim strSQL As String
 
         cmdSource.Connection = conSrc

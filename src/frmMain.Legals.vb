@@ -119,7 +119,7 @@ Partial Public Class frmMain
 
             If Not String.IsNullOrEmpty(strDocField) Then
                 If Not IsDBNull(drExisting.Item(strDocField)) Then
-                    strDocNumber = Trim(drExisting.Item(strDocField)) & String.Empty
+                    strDocNumber = Trim(drExisting.Item(strDocField))
                 End If
             End If
 
@@ -396,7 +396,6 @@ Partial Public Class frmMain
             'Call the text cleaning method in the module to clean the dirty legal data
             oExistingLegal = LegalTextCleaner.Clean(oDirtyFieldsCollection)
 
-            Dim oUtil As New Util()
             Dim oPatternProvider As PatternProvider
             Dim lngCompareValue As Long
 
@@ -519,7 +518,7 @@ Partial Public Class frmMain
 
             If Not String.IsNullOrEmpty(strDocField) Then
                 If Not IsDBNull(drExisting.Item(strDocField)) Then
-                    strDocNumber = Trim(drExisting.Item(strDocField)) & String.Empty
+                    strDocNumber = Trim(drExisting.Item(strDocField))
                 End If
             End If
 

@@ -458,7 +458,6 @@ Partial Public Class frmMain
             Dim strDocNumber As String
             Dim sSourceCol, sPreviousDocNumber As String
             Dim intDocID As Integer
-            Dim sSQLFindDocID As String
 
             sSourceCol = "user_doc_no"
             strDocNumber = String.Empty

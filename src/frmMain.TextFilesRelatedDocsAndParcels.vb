@@ -46,7 +46,7 @@ Partial Public Class frmMain
             '--Format zip
             If dtrSource("Zip") IsNot DBNull.Value Then
                 ' Trimmed first so padding in the source does not change the length checks below.
-                zip = Trim(dtrSource("Zip")) & ""
+                zip = Trim(dtrSource("Zip"))
             Else
                 zip = ""
             End If
@@ -61,7 +61,7 @@ Partial Public Class frmMain
                 End If
             End If
 
-            cust_code = Trim(dtrSource("CustCode")) & ""
+            cust_code = Trim(dtrSource("CustCode"))
 
             UpdateStatus("Converting customer " & name, False)
 
@@ -144,8 +144,7 @@ Partial Public Class frmMain
             ' Numeric document numbers pass through Double to drop leading zeros, e.g.
             ' "0002008000036" becomes "2008000036", so they match the destination numbering.
             If IsNumeric(docno) Then
-                Dim dblDocNo As Double = Val(docno & "")
-                docno = dblDocNo.ToString
+                docno = Val(docno).ToString
             End If
             docid = GetDocID(conDest, docno)
 
@@ -160,27 +159,27 @@ Partial Public Class frmMain
             partyid = GetPartyID(conDest, docid, grec_type)
 
             If dtrSource("Addr1") IsNot DBNull.Value Then
-                addr1 = Trim(dtrSource("Addr1")) & ""
+                addr1 = Trim(dtrSource("Addr1"))
             Else
                 addr1 = ""
             End If
             If dtrSource("Addr2") IsNot DBNull.Value Then
-                addr2 = Trim(dtrSource("Addr2")) & ""
+                addr2 = Trim(dtrSource("Addr2"))
             Else
                 addr2 = ""
             End If
             If dtrSource("City") IsNot DBNull.Value Then
-                city = Trim(dtrSource("City")) & ""
+                city = Trim(dtrSource("City"))
             Else
                 city = ""
             End If
             If dtrSource("State") IsNot DBNull.Value Then
-                state = Trim(dtrSource("State")) & ""
+                state = Trim(dtrSource("State"))
             Else
                 state = ""
             End If
             If dtrSource("Zip") IsNot DBNull.Value Then
-                zip = Trim(dtrSource("Zip")) & ""
+                zip = Trim(dtrSource("Zip"))
             Else
                 zip = ""
             End If
@@ -256,23 +255,22 @@ Partial Public Class frmMain
         cmdSource.CommandText = sql
         adaSource.SelectCommand = cmdSource
         adaSource.Fill(dtSource)
-        Dim recct = dtSource.Rows.Count
         Dim dtrSource As OleDbDataReader = cmdSource.ExecuteReader()
 
         Do While dtrSource.Read()
             Dim relateddocid As Integer
             Dim docid As Integer
             Dim relateddocno, docno As String
-            docno = Trim(dtrSource("user_doc_no")) & ""
+            docno = Trim(dtrSource("user_doc_no"))
 
             If dtrSource("assoc_doc_no") IsNot DBNull.Value Then
-                relateddocno = Trim(dtrSource("assoc_doc_no")) & ""
+                relateddocno = Trim(dtrSource("assoc_doc_no"))
             Else
                 relateddocno = ""
             End If
 
-            docid = GetDocID(conDest, docno) & ""
-            relateddocid = GetDocID(conDest, relateddocno) & ""
+            docid = GetDocID(conDest, docno)
+            relateddocid = GetDocID(conDest, relateddocno)
             ' A related number that resolves to a document ID is stored by ID only. The number
             ' text is kept only when no ID greater than zero was found.
             If relateddocid > 0 Then relateddocno = ""
@@ -332,7 +330,7 @@ Partial Public Class frmMain
 
             Dim docno As String
 
-            docno = Trim(dtrSource("user_doc_no")) & ""
+            docno = Trim(dtrSource("user_doc_no"))
             assessorno = dtrSource("parcel_no") & ""
             docid = GetDocID(conDest, docno)
 
@@ -340,7 +338,7 @@ Partial Public Class frmMain
 
             ' Val reads only the leading numeric part. Empty values, "0", "00-123" and "A12" all
             ' give 0 and are skipped without a log entry, while "12-34" gives 12 and is inserted.
-            If Val(assessorno & "") = 0 Then  'ie None can be turned off
+            If Val(assessorno) = 0 Then  'ie None can be turned off
             ElseIf docid > 0 Then
                 'Insert assessor number into AssessorNumbers
                 SQL = "INSERT INTO AssessorNumbers (DocID, AssessorNumber, FromReceipt) " _
@@ -467,7 +465,7 @@ Partial Public Class frmMain
                 If Not File.Exists(SourceBase & "\" & sourceTableName) Then flSource.CopyTo(SourceBase & "\" & sourceTableName)
 
                 'get filenames and document numbers from data file
-                SQL = "SELECT * FROM " & sourceTableName & ""
+                SQL = "SELECT * FROM " & sourceTableName
                 cmdSource.CommandText = SQL
                 adaSource.SelectCommand = cmdSource
                 dtSource.Clear()

@@ -14,8 +14,6 @@ Imports DocuPro.LegalUtil
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    Private a As DateTime
-
     ''' <summary>
     ''' Any error while loading departments is swallowed, so leaving the field never raises to the
     ''' user.
@@ -174,40 +172,29 @@ Partial Public Class frmMain
         Dim cmdTarget As New OleDbCommand
         Dim daSource As New OleDbDataAdapter
         Dim dtSourceBatch As New DataTable
-        Dim dtSearch As DataTable
         Dim drSearch As OleDbDataReader = Nothing
-        Dim row As DataRow
-        Dim foundRows() As DataRow
 
-        Dim name As String
         Dim strName As String
         Dim deptID As Integer
         Dim docID As Integer
         Dim sql As String
-        Dim intDefault As Integer
         Dim path As String
-        Dim dataPath As String
         Dim baseDirectory As String
         Dim archiveNumber As String
         Dim departmentName As String
         Dim documentFolder As String
         Dim revisionFolder As String
         Dim paddedPageNumber As String
-        Dim year As Integer
         Dim imgSearch As String
         Dim pageNumber As Integer
         Dim retDirectory As DirectoryInfo
         Dim created As DateTime
         Dim imgDirectory As String
         Dim revLocation As String
-        Dim count As Integer
         Dim fileName As String
-        Dim docType As String
-        Dim originalCreated As DateTime
         Dim dest As String
         Dim relPath As String
         Dim imgFile As FileInfo
-        Dim logOnly As Boolean
         Dim files() As FileInfo
 
         cmdSelect.Connection = conSrc
@@ -254,7 +241,7 @@ Partial Public Class frmMain
                 ' an empty string.
                 If Not IsDBNull(drSearch.Item("PageNo")) Then
                     paddedPageNumber = drSearch.Item("PageNo").ToString
-                    pageNumber = Val(paddedPageNumber & "")
+                    pageNumber = Val(paddedPageNumber)
                     paddedPageNumber = paddedPageNumber.PadLeft(4, "0")
                 End If
 
@@ -394,37 +381,19 @@ Partial Public Class frmMain
         Dim cmdTarget As New OleDbCommand
         Dim daSource As New OdbcDataAdapter
         Dim dtSourceBatch As New DataTable
-        Dim dtSearch As DataTable
-        Dim drSearch As OleDbDataReader
-        Dim name As String
-        Dim strName As String
         Dim deptID As Integer
         Dim docID As Integer
         Dim sql As String
-        Dim intDefault As Integer
         Dim path As String
-        Dim dataPath As String
-        Dim baseDirectory As String
         Dim archiveNumber As String
         Dim departmentName As String
-        Dim revNumber As String
-        Dim strPath As String
         Dim imageFile As String
-        Dim year As Integer
         Dim imgSearch As String
         Dim pageNumber As Integer
-        Dim retDirectory As DirectoryInfo
-        Dim created As DateTime
-        Dim imgDirectory As String
-        Dim revLocation As String
-        Dim count As Integer
         Dim fileName As String
-        Dim docType As String
-        Dim originalCreated As DateTime
         Dim dest As String
         Dim relPath As String
         Dim imgFile As FileInfo
-        Dim logOnly As Boolean
         Dim files() As FileInfo
 
         cmdSelect.Connection = conSrc
@@ -433,7 +402,6 @@ Partial Public Class frmMain
         mWarning = False
 
         Dim imgDir As String
-        Dim searchPattern As String
         Dim appDirectory As DirectoryInfo
         imgDir = txtSrcImages.Text
         If Not imgDir.EndsWith("\") Then imgDir += "\"

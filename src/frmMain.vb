@@ -76,7 +76,7 @@ Partial Public Class frmMain
     Const VFP_OLEDB_CONSTR As String = "Provider=vfpoledb;Data Source=C:\MyDataDirectory\;Collating Sequence=general;"
 
     '----------------------------------------------------------------------------------------------------
-    ';Hold state in the form
+    'Hold state in the form
     Dim mLogFile As FileStream
     ''' <summary>
     ''' Writes through mLogFile, so it must be flushed or closed before that stream is closed.

@@ -119,9 +119,9 @@ Module modConversion
     ''' </summary>
     Public Function FormatDateString(ByVal d As String) As String
         Dim retDate As String = String.Empty
-        Dim sYear As String = d.Substring(0, 4) & ""
-        Dim sMonth As String = d.Substring(4, 2) & ""
-        Dim sDay As String = d.Substring(6, 2) & ""
+        Dim sYear As String = d.Substring(0, 4)
+        Dim sMonth As String = d.Substring(4, 2)
+        Dim sDay As String = d.Substring(6, 2)
 
         retDate = sMonth & "/" & sDay & "/" & sYear
 
