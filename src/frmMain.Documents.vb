@@ -363,10 +363,10 @@ Partial Public Class frmMain
                     rcpt.ReceiptNumber = strReceiptNumber
                     rcpt.ReceiptDateTime = cleanedDoc.RecordDateTime
                     rcpt.Memo = String.Empty
-                    rcpt.CustomeriD = 0
+                    rcpt.CustomerID = 0
                     rcpt.CustomerName = String.Empty
                     rcpt.Amount = decAmountPaid
-                    DataController.receipt.StoreReceipt(rcpt)
+                    DataController.Receipt.StoreReceipt(rcpt)
 
                     ' IDENT_CURRENT returns the last identity issued for the Receipts table in any
                     ' session. It is taken as the id of the receipt just stored, so no other
@@ -483,7 +483,7 @@ Partial Public Class frmMain
                     ritm.InstrumentID = intInstID
                     ritm.ChargeTotal = decAmountPaid
                     rctItms.Add(ritm)
-                    DataController.receiptitem.StoreReceiptItems(rctItms)
+                    DataController.ReceiptItem.StoreReceiptItems(rctItms)
 
                     ' The value is taken as the id of the single receipt item stored just above.
                     strData = "SELECT IDENT_CURRENT('ReceiptItems')"
@@ -512,7 +512,7 @@ Partial Public Class frmMain
                     tran.Amount = decAmountPaid
                     tran.PaymentType = "Cash"
                     trans.Add(tran)
-                    DataController.transaction.StoreTransactions(trans)
+                    DataController.Transaction.StoreTransactions(trans)
 
 
                 End If

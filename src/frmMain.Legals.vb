@@ -427,7 +427,7 @@ Partial Public Class frmMain
             ' and not stored, but it still advanced iCount.
             If iDocID > 0 Then
                 Try
-                    ConversionStorage.DataController.legals.StoreLegal(oLegal)
+                    ConversionStorage.DataController.Legals.StoreLegal(oLegal)
                 Catch ex As Exception
                     WriteLogEntry(strDocNumber & "> exception occurred writing legal record: " & ex.Message)
                 Finally
@@ -822,7 +822,7 @@ Partial Public Class frmMain
 
             If iDocID > 0 Then
                 Try
-                    ConversionStorage.DataController.legals.StoreLegal(oLegal)
+                    ConversionStorage.DataController.Legals.StoreLegal(oLegal)
                 Catch ex As Exception
                     WriteLogEntry(strDocNumber & "> exception occurred writing legal record: " & ex.Message)
                 Finally

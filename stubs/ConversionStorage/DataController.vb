@@ -25,7 +25,7 @@ Namespace Global.ConversionStorage
         Public Class Receipt
             Public Shared Sub StoreReceipt(ByVal r As Domain.Receipt)
                 Insert("Receipts", "ReceiptNumber, ReceiptDateTime, Memo, CustomerID, CustomerName, Amount",
-                       r.ReceiptNumber, r.ReceiptDateTime, r.Memo, r.CustomeriD, r.CustomerName, r.Amount)
+                       r.ReceiptNumber, r.ReceiptDateTime, r.Memo, r.CustomerID, r.CustomerName, r.Amount)
             End Sub
         End Class
 

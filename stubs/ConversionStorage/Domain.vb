@@ -10,7 +10,7 @@ Namespace Global.ConversionStorage.Domain
         Public ReceiptNumber As String
         Public ReceiptDateTime As Date?
         Public Memo As String
-        Public CustomeriD As Integer
+        Public CustomerID As Integer
         Public CustomerName As String
         Public Amount As Decimal
     End Class
